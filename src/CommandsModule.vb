@@ -88,7 +88,7 @@ Module CommandsModule
                         End If
                     Case "recycle"
                         If File.Exists(Name) = True Then
-                            My.Computer.FileSystem.DeleteFile(Name, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin)
+                            FileIO.FileSystem.DeleteFile(Name, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin)
                         ElseIf Directory.Exists(Name) Then
                             ' Error dialogs can appear. With DoNothing, a cancelled dialog does
                             ' not raise an error.
@@ -434,15 +434,10 @@ Module CommandsModule
     Public Sub NetCalc()
 
 #Region "Variables"
-        ' Answer is an Integer, so every result is rounded on assignment, with halves going to the
-        ' even neighbour: sqrt 2 prints 1, 7 / 2 prints 4, 5 / 2 prints 2. A division by zero or a
-        ' result beyond the Integer range cannot be converted and ends in the catch below.
-        Dim Answer As Integer = 0 ' Answer
+        Dim Answer As Double = 0 ' Answer
         Dim Cancelled As Boolean = False
         Dim [Operator] As String ' Math Operator
-        ' Number2 is an Integer, so the second operand is rounded as soon as it is read: typing
-        ' 2.5 stores 2.
-        Dim Number1 As Double, Number2 As Integer ' Math Numbers
+        Dim Number1 As Double, Number2 As Double ' Math Numbers
         Dim ObjectNumber As Object = Nothing
 
 #End Region
