@@ -49,15 +49,15 @@ Module CommandsModule
             For Each Name As String In NamesCollection
                 Try
                     ' The backslash is added only on the first pass, because EndsWith is then
-                    ' true. Each name is appended as typed, so "a.txt&b.txt,D:\out" targets
+                    ' true. Each name's last part is appended, so "C:\a.txt&b.txt,D:\out" targets
                     ' D:\out\a.txt and D:\out\b.txt.
                     If Destination(1).EndsWith("\") = False Then Destination(1) += "\"
                     If File.Exists(Name) = True Then
                         ' Without an overwrite flag, an existing target raises an error. It is
                         ' printed and the remaining names are still processed.
-                        My.Computer.FileSystem.CopyFile(Name, Destination(1) + Name)
+                        My.Computer.FileSystem.CopyFile(Name, Destination(1) + Path.GetFileName(Name))
                     ElseIf Directory.Exists(Name) Then
-                        My.Computer.FileSystem.CopyDirectory(Name, Destination(1) + Name)
+                        My.Computer.FileSystem.CopyDirectory(Name, Destination(1) + Path.GetFileName(Name))
                     Else
                         WriteLine($"Could Not Find: {Name}")
                     End If
@@ -117,9 +117,9 @@ Module CommandsModule
                     If File.Exists(Name) = True Then
                         ' An existing target raises an error here as in NetCopy. The message is
                         ' printed and the loop continues.
-                        My.Computer.FileSystem.MoveFile(Name, Destination(1) + Name)
+                        My.Computer.FileSystem.MoveFile(Name, Destination(1) + Path.GetFileName(Name))
                     ElseIf Directory.Exists(Name) Then
-                        My.Computer.FileSystem.MoveDirectory(Name, Destination(1) + Name)
+                        My.Computer.FileSystem.MoveDirectory(Name, Destination(1) + Path.GetFileName(Name))
                     Else
                         WriteLine($"Could Not Find: {Name}")
                     End If
@@ -373,19 +373,19 @@ Module CommandsModule
         Try
             Dim Age, Birthday, Email, Fullname, Gender, Phone, Website As String
             Write("Full Name: ")
-            Fullname = ReadLine()
+            Fullname = Net.WebUtility.HtmlEncode(ReadLine())
             Write("Age: ")
-            Age = ReadLine()
+            Age = Net.WebUtility.HtmlEncode(ReadLine())
             Write("Gender: ")
-            Gender = ReadLine()
+            Gender = Net.WebUtility.HtmlEncode(ReadLine())
             Write("Birthday: ")
-            Birthday = ReadLine()
+            Birthday = Net.WebUtility.HtmlEncode(ReadLine())
             Write("Phone Number: ")
-            Phone = ReadLine()
+            Phone = Net.WebUtility.HtmlEncode(ReadLine())
             Write("E-Mail Address: ")
-            Email = ReadLine()
+            Email = Net.WebUtility.HtmlEncode(ReadLine())
             Write("Website Address: ")
-            Website = ReadLine()
+            Website = Net.WebUtility.HtmlEncode(ReadLine())
 
             FileContent = $"<HTML>{vbNewLine}<TITLE>{Fullname}</TITLE>{vbNewLine}"
             FileContent += $"<BODY BGCOLOR = #323232>{vbNewLine}"

@@ -129,7 +129,7 @@ Public Class JobTests
     <Fact>
     Public Sub CopyCopiesFilesAndFoldersIntoTheTarget()
         Make("a.txt", "b.txt", "docs/", "docs/x", "out/")
-        Dim Output As String = Run("copy a.txt&b.txt&docs,out|copy a.txt|copy nothere,out|copy|")
+        Dim Output As String = Run($"copy a.txt&{InFolder("b.txt")}&docs,out|copy a.txt|copy nothere,out|copy|")
         Assert.Equal("a.txt", File.ReadAllText(InFolder("out/a.txt")))
         Assert.True(File.Exists(InFolder("out/b.txt")))
         Assert.True(File.Exists(InFolder("out/docs/x")))
@@ -208,7 +208,7 @@ Public Class JobTests
     <Fact>
     Public Sub MoveMovesIntoTheTarget()
         Make("a.txt", "docs/", "out/")
-        Dim Output As String = Run("move a.txt&docs,out|move a.txt|")
+        Dim Output As String = Run($"move {InFolder("a.txt")}&docs,out|move a.txt|")
         Assert.True(File.Exists(InFolder("out/a.txt")))
         Assert.True(Directory.Exists(InFolder("out/docs")))
         Assert.False(File.Exists(InFolder("a.txt")))
