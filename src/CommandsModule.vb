@@ -438,7 +438,6 @@ Module CommandsModule
         Dim Cancelled As Boolean = False
         Dim [Operator] As String ' Math Operator
         Dim Number1 As Double, Number2 As Double ' Math Numbers
-        Dim ObjectNumber As Object = Nothing
 
 #End Region
 
@@ -449,10 +448,9 @@ Module CommandsModule
             WriteLine("" & vbTab & "pow" & vbTab & "+" & vbTab & "-" & vbTab & "*" & vbTab & "/")
             WriteLine()
             Write("First Number: ")
-            ObjectNumber = ReadLine()
             ' Parsed with the current culture. Empty or non-numeric input throws, and the catch
             ' below prints the message.
-            Number1 = Convert.ToDouble(ObjectNumber)
+            Number1 = Convert.ToDouble(ReadLine())
 
             Write("Operator: ")
             [Operator] = ReadLine()
@@ -472,33 +470,23 @@ Module CommandsModule
                 Case "log10" : Answer = Math.Log10(Number1)
                 Case "+"
                     Write("Second Number: ")
-                    ObjectNumber = Nothing
-                    ObjectNumber = ReadLine()
-                    Number2 = Convert.ToDouble(ObjectNumber)
+                    Number2 = Convert.ToDouble(ReadLine())
                     Answer = Number1 + Number2
                 Case "-"
                     Write("Second Number: ")
-                    ObjectNumber = Nothing
-                    ObjectNumber = ReadLine()
-                    Number2 = Convert.ToDouble(ObjectNumber)
+                    Number2 = Convert.ToDouble(ReadLine())
                     Answer = Number1 - Number2
                 Case "*"
                     Write("Second Number: ")
-                    ObjectNumber = Nothing
-                    ObjectNumber = ReadLine()
-                    Number2 = Convert.ToDouble(ObjectNumber)
+                    Number2 = Convert.ToDouble(ReadLine())
                     Answer = Number1 * Number2
                 Case "/"
                     Write("Second Number: ")
-                    ObjectNumber = Nothing
-                    ObjectNumber = ReadLine()
-                    Number2 = Convert.ToDouble(ObjectNumber)
+                    Number2 = Convert.ToDouble(ReadLine())
                     Answer = Number1 / Number2
                 Case "pow"
                     Write("Second Number: ")
-                    ObjectNumber = Nothing
-                    ObjectNumber = ReadLine()
-                    Number2 = Convert.ToDouble(ObjectNumber)
+                    Number2 = Convert.ToDouble(ReadLine())
                     Answer = Number1 ^ Number2
                 Case Else
                     WriteLine()
