@@ -344,12 +344,9 @@ Module CommandsModule
         Next
     End Sub
 
-    ''' <summary>
-    ''' The parameter Path hides System.IO.Path within this method.
-    ''' </summary>
-    Public Sub NetSet(ByVal Path As String)
-        If Path.Contains("=") Then
-            NamesCollection = Path.Split("=")
+    Public Sub NetSet(ByVal Assignment As String)
+        If Assignment.Contains("=") Then
+            NamesCollection = Assignment.Split("=")
             Try
                 ' Text after a second "=" is dropped: "A=b=c" sets A to "b". An empty value such
                 ' as "A=" removes the variable. Changes apply to this process and to processes it
@@ -358,7 +355,7 @@ Module CommandsModule
             Catch ex As Exception
                 WriteLine(ex.Message)
             End Try
-        ElseIf Path = "NOTHING" Then
+        ElseIf Assignment = "NOTHING" Then
             Dim I As Integer = 1
             Do Until Environ(I) = ""
                 WriteLine(Environ(I))
