@@ -3,10 +3,10 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' One test a job of ../shared/JOBS.md: each starts ./cmdnet as its users do, in a fresh temporary
+''' Tests of Command.Net's commands: each starts ./cmdnet as its users do, in a fresh temporary
 ''' folder, with the test's lines on standard input, and reads what it prints and leaves.
 ''' </summary>
-Public Class JobTests
+Public Class CommandTests
     Implements IDisposable
 
     Private ReadOnly Folder As String = Directory.CreateTempSubdirectory("cmdnet").FullName
