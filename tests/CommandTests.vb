@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Text.RegularExpressions
-Imports Xunit
-
 ''' <summary>
 ''' Tests of Command.Net's commands: each starts ./cmdnet as its users do, in a fresh temporary
 ''' folder, with the test's lines on standard input, and reads what it prints and leaves.
